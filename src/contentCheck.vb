@@ -1,0 +1,131 @@
+Imports System.Net
+
+Module contentCheck
+    Function comprobarContenido(Optional ByRef errorInfo As String = "") As Integer
+        ' COMPROBAR ACTUALIZACIÓN DE CONTENIDO PARA COMPATIBILIDAD
+        ' Resultado estándar: -1 = Error de conexión: errorInfo's just been changed.
+        '                      0 = OK
+        '                      1 = Actualización encontrada: Menor.
+        '                      2 = Actualización encontrada: Mayor.
+        Dim downloaded As Boolean = False
+        Try
+            Dim dlClient As New WebClient
+            Dim urlPC As String = dlClient.DownloadString("http://updates.example/PCU/content_ver.txt")
+            If Not urlPC.Contains("404") And Not urlPC.Contains("403") Then
+                'Si no se ha devuelto 404 ni 403, el servidor ha respondido y la página existe.
+                ' Separación en componentes de versión
+                Dim strComps() As String = Split(urlPC, ".")
+
+                MainMenu.pc_major_new = Convert.ToInt32(strComps(0))
+                MainMenu.pc_minor_new = Convert.ToInt32(strComps(1))
+                MainMenu.pc_rev_new = Convert.ToInt32(strComps(2))
+                ' Comprobación de actualización Mayor o Menor disponible.
+                If Convert.ToInt32(strComps(0)) > MainMenu.pc_major Then
+                    Return 2 ' Actualización Mayor
+                ElseIf Convert.ToInt32(strComps(1)) > MainMenu.pc_minor Or Convert.ToInt32(strComps(2)) > MainMenu.pc_rev Then
+                    Return 1 ' Actualización Menor
+                End If
+            Else
+                ' Error
+                If urlPC.Contains("404") Then
+                    errorInfo = "La dirección establecida como repositorio a devuelto 404."
+                End If
+                If urlPC.Contains("403") Then
+                    errorInfo = "La dirección establecida como repositorio a devuelto 403."
+                End If
+                Return -1
+            End If
+        Catch ex As Exception
+            errorInfo = ex.Message & " " & ex.Source & " " & ex.StackTrace
+            Return -1
+        End Try
+        Return 0
+
+
+    End Function
+
+    Public Function descargarActualizacion(ByVal tipo As Integer, Optional ByRef errorInfo As String = "") As Integer
+        Try
+            Dim pcType As String = ""
+            Dim pcDir As String = ""
+            If tipo = 0 Then
+                pcType = "http://updates.example/PCU/PC_minor.zip"
+                pcDir = Application.StartupPath & "/PC_minor.zip"
+            ElseIf tipo = 1 Then
+                pcType = "http://updates.example/PCU/PC_major.zip"
+                pcDir = Application.StartupPath & "/PC_major.zip"
+            Else
+                errorInfo = "Parámetro de entrada 'tipo' fuera de lo esperado"
+                Return -1
+            End If
+
+            If My.Computer.FileSystem.FileExists(pcDir) Then
+                My.Computer.FileSystem.DeleteFile(pcDir)
+            End If
+            'Descargar archivos desde Internet
+            Dim myWebClient As New WebClient
+            'Subscribir a la Actualización de Progreso
+            AddHandler myWebClient.DownloadProgressChanged, Sub(s, e) MainMenu.updateProgbar(e.ProgressPercentage)
+            AddHandler myWebClient.DownloadFileCompleted, Sub(s, e)
+                                                              If e.Error IsNot Nothing Then
+                                                                  MainMenu.updateDownloaded(False, e.Error.Message & " " & e.Error.Source & " " & e.Error.StackTrace)
+                                                              ElseIf e.Cancelled Then
+                                                                  MainMenu.updateDownloaded(False, "Descarga cancelada.")
+                                                              Else
+                                                                  MainMenu.updateDownloaded(True, "El asincrónico no aportó información")
+                                                              End If
+                                                          End Sub
+
+            myWebClient.DownloadFileAsync(New Uri(pcType), pcDir)
+
+            Return 0
+        Catch ex As Exception
+            errorInfo = ex.Message & " " & ex.Source & " " & ex.StackTrace
+            Return -1
+
+        End Try
+    End Function
+
+    ' Listings for Blacklist
+    Public Function getBlacklist(ByVal updateType As Integer, Optional ByRef errorInfo As String = "") As String()
+        If updateType = 0 Then
+            Dim blacklist() As String = {
+                "winhttp.dll",
+                "mods.yml",
+                "changelog.txt",
+                "BepInEx",
+                "doorstop_config.ini",
+                ".doorstop_version",
+                "_state"
+            }
+            Return blacklist
+        Else
+            Dim blacklist() As String = {
+                "_CommonRedist",
+                "_state",
+                "BepInEx",
+                "Lethal Company_Data",
+                "Mirage",
+                "MonoBleedingEdge",
+                ".doorstop_version",
+                "changelog.txt",
+                "dlllist.txt",
+                "doorstop_config.ini",
+                "Lethal Company.exe",
+                "mods.yml",
+                "nvngx_dlss.dll",
+                "nvngx.dll",
+                "NVUnityPlugin.dll",
+                "OnlineFix.ini",
+                "OnlineFix64.dll",
+                "SteamOverlay64.dll",
+                "UnityCrashHandler64.exe",
+                "UnityPlayer.dll",
+                "winhttp.dll",
+                "winmm.dll"
+            }
+            Return blacklist
+        End If
+
+    End Function
+End Module

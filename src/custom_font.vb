@@ -1,0 +1,26 @@
+Imports System.Drawing.Text
+Imports System.Runtime.InteropServices
+
+Module custom_font
+    Public customFont As PrivateFontCollection
+    Public Function LoadCustomFont() As Font
+        customFont = New PrivateFontCollection()
+        ' Dirty Fix for being unable to add external font files from EMBEDDED resources
+        Dim fontBytes() As Byte = My.Resources.LCFont
+        Dim data As IntPtr = Marshal.AllocCoTaskMem(fontBytes.Length)
+        Marshal.Copy(fontBytes, 0, data, fontBytes.Length)
+        customFont.AddMemoryFont(data, fontBytes.Length)
+        Marshal.FreeCoTaskMem(data)
+        If customFont.Families.Length > 0 Then
+            Dim fontName As String = customFont.Families(0).Name ' Change the index if necessary
+            Console.WriteLine("Loaded Font Family: " & fontName)
+            Dim customFontInstance As New Font(fontName, 12, FontStyle.Regular)
+            Return customFontInstance
+        Else
+            Console.WriteLine("No font family was loaded.")
+            Return Nothing
+        End If
+
+    End Function
+
+End Module
