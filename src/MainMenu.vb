@@ -1,5 +1,6 @@
 Imports System
 Imports System.Text.Encoding
+Imports Convert = System.Convert
 Imports System.IO.Compression
 Imports System.Diagnostics
 Imports System.ComponentModel

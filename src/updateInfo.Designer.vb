@@ -88,7 +88,7 @@ Partial Class updateInfo
         Me.TextBox1.Font = New System.Drawing.Font("SimSun", 24.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.TextBox1.ForeColor = System.Drawing.Color.OrangeRed
         Me.TextBox1.Location = New System.Drawing.Point(154, 447)
-        Me.TextBox1.MaxLength = 30
+        Me.TextBox1.MaxLength = 33
         Me.TextBox1.Name = "TextBox1"
         Me.TextBox1.Size = New System.Drawing.Size(483, 37)
         Me.TextBox1.TabIndex = 24
