@@ -661,7 +661,7 @@ Public Class MainMenu
                 For Each del In blacklist
                     EnviarConsola("ELIMINANDO " + del + " ...")
                     If My.Computer.FileSystem.FileExists(Application.StartupPath + "/" + del) Then
-                        My.Computer.FileSystem.DeleteFile(Application.StartupPath + "/" + del, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
+                        My.Computer.FileSystem.DeleteFile(Application.StartupPath + "/" + del, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin, FileIO.UICancelOption.ThrowException)
                     End If
                     If My.Computer.FileSystem.DirectoryExists(Application.StartupPath + "\" + del) Then
                         My.Computer.FileSystem.DeleteDirectory(Application.StartupPath + "\" + del, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
@@ -884,7 +884,7 @@ Public Class MainMenu
                     Continue For
                 End If
                 If My.Computer.FileSystem.FileExists(Application.StartupPath + "/" + del) Then
-                    My.Computer.FileSystem.DeleteFile(Application.StartupPath + "/" + del, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
+                    My.Computer.FileSystem.DeleteFile(Application.StartupPath + "/" + del, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin, FileIO.UICancelOption.ThrowException)
                 End If
                 If My.Computer.FileSystem.DirectoryExists(Application.StartupPath + "/" + del) Then
                     My.Computer.FileSystem.DeleteDirectory(Application.StartupPath + "/" + del, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
@@ -917,7 +917,7 @@ Public Class MainMenu
                     Continue For
                 End If
                 If My.Computer.FileSystem.FileExists(Application.StartupPath + "/" + del) Then
-                    My.Computer.FileSystem.DeleteFile(Application.StartupPath + "/" + del, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
+                    My.Computer.FileSystem.DeleteFile(Application.StartupPath + "/" + del, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin, FileIO.UICancelOption.ThrowException)
                 End If
                 If My.Computer.FileSystem.DirectoryExists(Application.StartupPath + "/" + del) Then
                     My.Computer.FileSystem.DeleteDirectory(Application.StartupPath + "/" + del, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
