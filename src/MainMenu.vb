@@ -580,7 +580,7 @@ Public Class MainMenu
             EnviarConsola("DESCARGA REALIZADA CORRECTAMENTE")
 
             Dim destZip As String
-            Dim destZipExtract As String = AppDomain.CurrentDomain.BaseDirectory
+            Dim destZipExtract As String = Application.StartupPath
 
             Dim lBlackErrorText As String = ""
 
