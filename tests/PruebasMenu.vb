@@ -33,6 +33,16 @@ Public Class PruebasMenu
     End Sub
 
     <Fact>
+    Sub Inicio_AvisaSiSeEjecutaDesdeElEscritorio()
+        Environment.SetEnvironmentVariable("XDG_DESKTOP_DIR", Juego)
+        Try
+            EnHiloUI(Sub() Assert.Contains("SE ESTÁ EJECUTANDO DESDE EL ESCRITORIO", MostrarMenu().Consola.Text))
+        Finally
+            Environment.SetEnvironmentVariable("XDG_DESKTOP_DIR", Nothing)
+        End Try
+    End Sub
+
+    <Fact>
     Sub MusicaYSfx_CambianElAjusteYElTextoSinDispositivoDeAudio()
         EnHiloUI(Sub()
                      Dim menu = MostrarMenu()
