@@ -3,18 +3,24 @@ Imports System.Runtime.InteropServices
 
 Module custom_font
     Public customFont As PrivateFontCollection
+    Private customFontData As IntPtr
     Public Function LoadCustomFont() As Font
+        ' The font memory is freed only with the collection that uses it
+        If customFont IsNot Nothing Then
+            customFont.Dispose()
+            Marshal.FreeCoTaskMem(customFontData)
+        End If
         customFont = New PrivateFontCollection()
         ' Dirty Fix for being unable to add external font files from EMBEDDED resources
         Dim fontBytes() As Byte = My.Resources.LCFont
         Dim data As IntPtr = Marshal.AllocCoTaskMem(fontBytes.Length)
         Marshal.Copy(fontBytes, 0, data, fontBytes.Length)
         customFont.AddMemoryFont(data, fontBytes.Length)
-        Marshal.FreeCoTaskMem(data)
+        customFontData = data
         If customFont.Families.Length > 0 Then
             Dim fontName As String = customFont.Families(0).Name ' Change the index if necessary
             Console.WriteLine("Loaded Font Family: " & fontName)
-            Dim customFontInstance As New Font(fontName, 12, FontStyle.Regular)
+            Dim customFontInstance As New Font(customFont.Families(0), 12, FontStyle.Regular)
             Return customFontInstance
         Else
             Console.WriteLine("No font family was loaded.")
