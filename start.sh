@@ -36,15 +36,17 @@ if [ "$modo" = juego ]; then
   printf '[Resolution]\nScale = 2\n' > "$base/juego/BepInEx/config/HDLethalCompany.cfg"
 fi
 
-mono "$base/servidor/servidor.exe" "$puerto" "$base/www" > "$base/servidor.log" 2>&1 &
+mono "$base/servidor/servidor.exe" "$puerto" "$base/www" "$base/confianza" > "$base/servidor.log" 2>&1 &
 servidor=$!
+# PCU confía en el certificado del servidor (almacén de Mono en XDG_CONFIG_HOME) cuando este ya escucha
+until grep -q puerto "$base/servidor.log"; do kill -0 $servidor; sleep 0.2; done
 cp "$(command -v sleep)" "$base/steam"
 "$base/steam" infinity &
 steam=$!
 trap 'kill $servidor $steam 2>/dev/null' EXIT
 
 cd "$base/juego"
-export http_proxy=http://127.0.0.1:$puerto MONO_IOMAP=all
+export http_proxy=http://127.0.0.1:$puerto MONO_IOMAP=all XDG_CONFIG_HOME="$base/confianza"
 mono "$base/juego/PCU.exe" || true
 # Tras una autoactualización sigue el PCU.exe nuevo
 while pgrep -f "$base/juego/PCU" > /dev/null; do sleep 1; done

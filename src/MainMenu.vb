@@ -31,13 +31,13 @@ Public Class MainMenu
 
     Private Sub MainMenu_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
-        If System.IO.File.Exists("PCU_OLD.exe") Then
+        If System.IO.File.Exists(Application.StartupPath + "/PCU_OLD.exe") Then
 
-            If Not Application.ExecutablePath.Contains("/PCU_OLD.exe") Then
-                System.IO.File.Delete("PCU_OLD.exe")
+            If System.IO.Path.GetFileName(Application.ExecutablePath) <> "PCU_OLD.exe" Then
+                System.IO.File.Delete(Application.StartupPath + "/PCU_OLD.exe")
                 My.Settings.Upgrade()
             Else
-                If System.IO.File.Exists("PCU.exe") Then
+                If System.IO.File.Exists(Application.StartupPath + "/PCU.exe") Then
                     EnviarConsola("Se ha detectado una actualización fallida o completada a medias." + vbCrLf +
                                    "¿Estás seguro que has abierto el ejecutable correcto? -> Abre el ejecutable sin la extensión _OLD.exe" + vbCrLf +
                                    "¿No se abre? -> Prueba actualizar de nuevo o puede que el autoactualizador esté fallando.", 3)
@@ -67,6 +67,7 @@ Public Class MainMenu
                 doritoOdds = 10000000
             Case Else
                 My.Settings.amberStage = 0
+                doritoOdds = 50
         End Select
 
         Debug.WriteLine(doritoOdds)
@@ -202,6 +203,7 @@ Public Class MainMenu
                 MsgBox(ex.Message)
             End Try
         Next
+        g.Dispose()
         BackgroundImage = bmp
 
         Return retList
@@ -935,11 +937,11 @@ Public Class MainMenu
             Exit Sub
         End If
 
-        If System.IO.File.Exists("PC_major.zip") Then
-            System.IO.File.Delete("PC_major.zip")
+        If System.IO.File.Exists(Application.StartupPath + "/PC_major.zip") Then
+            System.IO.File.Delete(Application.StartupPath + "/PC_major.zip")
         End If
-        If System.IO.File.Exists("PC_minor.zip") Then
-            System.IO.File.Delete("PC_minor.zip")
+        If System.IO.File.Exists(Application.StartupPath + "/PC_minor.zip") Then
+            System.IO.File.Delete(Application.StartupPath + "/PC_minor.zip")
         End If
 
     End Sub

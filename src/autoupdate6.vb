@@ -7,7 +7,7 @@ Module autoupdate6
         Dim versionNueva As Version
         Try
             Dim dlClient As New WebClient
-            versionNueva = New Version(dlClient.DownloadString("http://updates.example/PCU/PCU_ver.txt").Trim())
+            versionNueva = New Version(dlClient.DownloadString("https://updates.example/PCU/PCU_ver.txt").Trim())
         Catch ex As Exception
             If avisar Then
                 MsgBox("NO SE HA PODIDO CONECTAR CON EL SERVIDOR DE ACTUALIZACIONES DE PCU." + vbCrLf + ex.Message, MsgBoxStyle.Exclamation)
@@ -26,7 +26,7 @@ Module autoupdate6
         Try
             My.Computer.FileSystem.MoveFile(Application.ExecutablePath, Application.StartupPath & "/PCU_OLD.exe", True)
             Dim dlClient As New WebClient
-            dlClient.DownloadFile("http://updates.example/PCU/PCU.exe", Application.StartupPath & "/PCU.exe")
+            dlClient.DownloadFile("https://updates.example/PCU/PCU.exe", Application.StartupPath & "/PCU.exe")
             Process.Start(Application.StartupPath & "/PCU.exe")
         Catch ex As Exception
             MsgBox("LA ACTUALIZACIÓN DE PCU HA FALLADO." + vbCrLf + ex.Message, MsgBoxStyle.Critical)

@@ -10,7 +10,7 @@ Module contentCheck
         Dim downloaded As Boolean = False
         Try
             Dim dlClient As New WebClient
-            Dim urlPC As String = dlClient.DownloadString("http://updates.example/PCU/content_ver.txt")
+            Dim urlPC As String = dlClient.DownloadString("https://updates.example/PCU/content_ver.txt")
             If Not urlPC.Contains("404") And Not urlPC.Contains("403") Then
                 'Si no se ha devuelto 404 ni 403, el servidor ha respondido y la página existe.
                 ' Separación en componentes de versión
@@ -22,7 +22,7 @@ Module contentCheck
                 ' Comprobación de actualización Mayor o Menor disponible.
                 If Convert.ToInt32(strComps(0)) > MainMenu.pc_major Then
                     Return 2 ' Actualización Mayor
-                ElseIf Convert.ToInt32(strComps(1)) > MainMenu.pc_minor Or Convert.ToInt32(strComps(2)) > MainMenu.pc_rev Then
+                ElseIf Convert.ToInt32(strComps(0)) = MainMenu.pc_major And (Convert.ToInt32(strComps(1)) > MainMenu.pc_minor Or (Convert.ToInt32(strComps(1)) = MainMenu.pc_minor And Convert.ToInt32(strComps(2)) > MainMenu.pc_rev)) Then
                     Return 1 ' Actualización Menor
                 End If
             Else
@@ -49,10 +49,10 @@ Module contentCheck
             Dim pcType As String = ""
             Dim pcDir As String = ""
             If tipo = 0 Then
-                pcType = "http://updates.example/PCU/PC_minor.zip"
+                pcType = "https://updates.example/PCU/PC_minor.zip"
                 pcDir = Application.StartupPath & "/PC_minor.zip"
             ElseIf tipo = 1 Then
-                pcType = "http://updates.example/PCU/PC_major.zip"
+                pcType = "https://updates.example/PCU/PC_major.zip"
                 pcDir = Application.StartupPath & "/PC_major.zip"
             Else
                 errorInfo = "Parámetro de entrada 'tipo' fuera de lo esperado"
@@ -67,6 +67,7 @@ Module contentCheck
             'Subscribir a la Actualización de Progreso
             AddHandler myWebClient.DownloadProgressChanged, Sub(s, e) MainMenu.updateProgbar(e.ProgressPercentage)
             AddHandler myWebClient.DownloadFileCompleted, Sub(s, e)
+                                                              myWebClient.Dispose()
                                                               If e.Error IsNot Nothing Then
                                                                   MainMenu.updateDownloaded(False, e.Error.Message & " " & e.Error.Source & " " & e.Error.StackTrace)
                                                               ElseIf e.Cancelled Then

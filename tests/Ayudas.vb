@@ -128,8 +128,9 @@ Module Ayudas
         Return ruta
     End Function
 
-    ' El servidor de stubs/ con los datos de stubs/datos en www/PCU; WebClient lo usa como proxy.
-    Function IniciarServidor(www As String) As HttpListener
+    ' El servidor de stubs/ con los datos de stubs/datos en www/PCU; WebClient lo usa como proxy y confía en
+    ' su certificado por XDG_CONFIG_HOME (la misma carpeta en toda la ejecución: Mono la lee una vez).
+    Function IniciarServidor(www As String) As Sockets.TcpListener
         Dim datos As String = Path.Combine(Raiz(), "stubs", "datos")
         Dim pcu As String = Path.Combine(www, "PCU")
         Directory.CreateDirectory(pcu)
@@ -147,6 +148,8 @@ Module Ayudas
         Dim puerto As Integer = CType(libre.LocalEndpoint, IPEndPoint).Port
         libre.Stop()
         WebRequest.DefaultWebProxy = New WebProxy("http://127.0.0.1:" & puerto)
-        Return NorvoLia.Stubs.Servidor.Iniciar(puerto, www)
+        Dim confianza As String = Path.Combine(Path.GetTempPath(), "pcu-confianza")
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", confianza)
+        Return NorvoLia.Stubs.Servidor.Iniciar(puerto, www, confianza)
     End Function
 End Module

@@ -4,7 +4,7 @@ Public Class PruebasActualizacion
     Implements IDisposable
 
     Private ReadOnly www As String = Carpeta("pcu-www-")
-    Private ReadOnly servidor As HttpListener = IniciarServidor(www)
+    Private ReadOnly servidor As Sockets.TcpListener = IniciarServidor(www)
 
     Public Sub New()
         LimpiarJuego()
@@ -12,7 +12,7 @@ Public Class PruebasActualizacion
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        servidor.Close()
+        servidor.Stop()
         Directory.Delete(www, True)
         LimpiarJuego()
     End Sub

@@ -155,7 +155,13 @@ Public Class PruebasMenu
                                              fuente = dialogo.Mensaje.Font.FontFamily.Name
                                              dialogo.Cerrar.PerformClick()
                                          End Sub)
-                     MostrarMenu()
+                     ' Pasado el nivel 5 se vuelve al 0 (uno entre 50): la carga del menú se repite hasta que sale.
+                     Dim menu As MainMenu = Programa.Forms.MainMenu
+                     Dim cargar = GetType(Form).GetMethod("OnLoad", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                     Assert.True(Esperar(Function()
+                                             cargar.Invoke(menu, {EventArgs.Empty})
+                                             Return fuente IsNot Nothing
+                                         End Function), "Amber no se abrió")
                      Assert.Equal(custom_font.customFont.Families(0).Name, fuente)
                      Programa.Settings.Reload()
                      Assert.Equal(1, Programa.Settings.amberStage)

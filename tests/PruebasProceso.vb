@@ -6,13 +6,13 @@ Public Class PruebasProceso
     Implements IDisposable
 
     Private ReadOnly www As String = Carpeta("pcu-www-")
-    Private ReadOnly servidor As HttpListener = IniciarServidor(www)
+    Private ReadOnly servidor As Sockets.TcpListener = IniciarServidor(www)
     Private ReadOnly aparte As String = Carpeta("pcu-juego-")
     Private ReadOnly datos As String = Carpeta("pcu-datos-")
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Ejecutar("pkill", "-f " & aparte)
-        servidor.Close()
+        servidor.Stop()
         For Each ruta In {www, aparte, datos}
             Directory.Delete(ruta, True)
         Next
