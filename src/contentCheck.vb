@@ -7,14 +7,13 @@ Module contentCheck
         '                      0 = OK
         '                      1 = Actualización encontrada: Menor.
         '                      2 = Actualización encontrada: Mayor.
-        Dim downloaded As Boolean = False
         Try
             Dim dlClient As New WebClient
-            Dim urlPC As String = dlClient.DownloadString("https://updates.example/PCU/content_ver.txt")
-            If Not urlPC.Contains("404") And Not urlPC.Contains("403") Then
+            Dim verPC As String = dlClient.DownloadString("https://updates.example/PCU/content_ver.txt")
+            If Not verPC.Contains("404") And Not verPC.Contains("403") Then
                 'Si no se ha devuelto 404 ni 403, el servidor ha respondido y la página existe.
                 ' Separación en componentes de versión
-                Dim strComps() As String = Split(urlPC, ".")
+                Dim strComps() As String = Split(verPC, ".")
 
                 MainMenu.pc_major_new = Convert.ToInt32(strComps(0))
                 MainMenu.pc_minor_new = Convert.ToInt32(strComps(1))
@@ -27,10 +26,10 @@ Module contentCheck
                 End If
             Else
                 ' Error
-                If urlPC.Contains("404") Then
+                If verPC.Contains("404") Then
                     errorInfo = "La dirección establecida como repositorio a devuelto 404."
                 End If
-                If urlPC.Contains("403") Then
+                If verPC.Contains("403") Then
                     errorInfo = "La dirección establecida como repositorio a devuelto 403."
                 End If
                 Return -1
@@ -46,21 +45,21 @@ Module contentCheck
 
     Public Function descargarActualizacion(ByVal tipo As Integer, Optional ByRef errorInfo As String = "") As Integer
         Try
-            Dim pcType As String = ""
-            Dim pcDir As String = ""
+            Dim pcUrl As String = ""
+            Dim pcZip As String = ""
             If tipo = 0 Then
-                pcType = "https://updates.example/PCU/PC_minor.zip"
-                pcDir = Application.StartupPath & "/PC_minor.zip"
+                pcUrl = "https://updates.example/PCU/PC_minor.zip"
+                pcZip = Application.StartupPath & "/PC_minor.zip"
             ElseIf tipo = 1 Then
-                pcType = "https://updates.example/PCU/PC_major.zip"
-                pcDir = Application.StartupPath & "/PC_major.zip"
+                pcUrl = "https://updates.example/PCU/PC_major.zip"
+                pcZip = Application.StartupPath & "/PC_major.zip"
             Else
                 errorInfo = "Parámetro de entrada 'tipo' fuera de lo esperado"
                 Return -1
             End If
 
-            If My.Computer.FileSystem.FileExists(pcDir) Then
-                My.Computer.FileSystem.DeleteFile(pcDir)
+            If My.Computer.FileSystem.FileExists(pcZip) Then
+                My.Computer.FileSystem.DeleteFile(pcZip)
             End If
             'Descargar archivos desde Internet
             Dim myWebClient As New WebClient
@@ -77,7 +76,7 @@ Module contentCheck
                                                               End If
                                                           End Sub
 
-            myWebClient.DownloadFileAsync(New Uri(pcType), pcDir)
+            myWebClient.DownloadFileAsync(New Uri(pcUrl), pcZip)
 
             Return 0
         Catch ex As Exception
