@@ -4,7 +4,6 @@ Imports Convert = System.Convert
 Imports System.IO.Compression
 Imports System.Diagnostics
 Imports System.ComponentModel
-Imports NAudio.Wave
 
 Public Class MainMenu
 
@@ -98,8 +97,8 @@ Public Class MainMenu
 
         End If
 
-        If Application.StartupPath.ToString = Environment.GetFolderPath(Environment.SpecialFolder.Desktop) Or
-           Application.StartupPath.ToString = Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory) Then
+        If Application.StartupPath = Environment.GetFolderPath(Environment.SpecialFolder.Desktop) Or
+           Application.StartupPath = Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory) Then
             Consola.AppendText(Environment.NewLine)
             Consola.AppendText("--------------------------------------------------------------------------------------------------------------------------------------------------------------------------------")
             Consola.AppendText(Environment.NewLine)
@@ -189,10 +188,10 @@ Public Class MainMenu
         Dim g = Graphics.FromImage(bmp)
         g.Clear(Color.Black)
         Dim boundsOfNewBitmap As Rectangle
-        For Each c In (From ct As Control In GetAllControls(Me) Select ct).ToList()
+        For Each c In GetAllControls(Me)
             Try
                 If c.Visible Then
-                    boundsOfNewBitmap = New Rectangle(New Point(c.Location.X, c.Location.Y), New Size(Size.Width, Size.Height))
+                    boundsOfNewBitmap = New Rectangle(c.Location, Size)
                     c.DrawToBitmap(bmp, boundsOfNewBitmap)
                     retList.Add(True)
                     c.Visible = False
@@ -213,14 +212,13 @@ Public Class MainMenu
 
         BackgroundImage = Nothing
 
-        Dim ckList As List(Of Control) = (From ct As Control In GetAllControls(Me) Select ct).ToList()
-        Dim itTick = 0
+        Dim indice = 0
 
-        For Each c In ckList
+        For Each c In GetAllControls(Me)
 
             Try
                 Try
-                    If listVis(itTick) Then
+                    If listVis(indice) Then
                         c.Visible = True
                     End If
 
@@ -228,7 +226,7 @@ Public Class MainMenu
                     MsgBox(ex.Message)
                 End Try
             Finally
-                itTick += 1
+                indice += 1
             End Try
 
         Next
@@ -550,21 +548,16 @@ Public Class MainMenu
 
     Public Sub updateProgbar(prog As Integer)
 
-        Dim newProg As Integer = prog
-        If newProg = 0 Then
-            newProg += 1
-        End If
-
         Dim newSize As New Size(500 * prog / 100.0, progbarFill.Size.Height)
 
         If newSize <> progbarFill.Size Then
             progbarFill.Size = newSize
 
-            Dim ljl = Consola.Lines.ToList()
-            If ljl.Count > 1 Then
-                ljl.RemoveAt(ljl.Count - 1)
-                ljl.RemoveAt(ljl.Count - 1)
-                Consola.Lines = ljl.ToArray()
+            Dim lineas = Consola.Lines.ToList()
+            If lineas.Count > 1 Then
+                lineas.RemoveAt(lineas.Count - 1)
+                lineas.RemoveAt(lineas.Count - 1)
+                Consola.Lines = lineas.ToArray()
                 Consola.Refresh()
             End If
 
@@ -961,7 +954,7 @@ Public Class MainMenu
         Consola.ScrollToCaret()
     End Sub
 
-    Private Sub SFX_Click(sender As Object, e As EventArgs) Handles Btn_sfx.Click
+    Private Sub Btn_sfx_Click(sender As Object, e As EventArgs) Handles Btn_sfx.Click
 
         sfx.PlaySFX(My.Resources.btn_sel)
 
@@ -1023,10 +1016,6 @@ Public Class MainMenu
 
         snow.rollSnowChance()
         snow.requestFrame()
-
-    End Sub
-
-    Private Sub PictureBox1_Click(sender As Object, e As EventArgs) Handles PictureBox1.Click
 
     End Sub
 
