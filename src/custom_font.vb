@@ -13,15 +13,13 @@ Module custom_font
         customFont = New PrivateFontCollection()
         ' Dirty Fix for being unable to add external font files from EMBEDDED resources
         Dim fontBytes() As Byte = My.Resources.LCFont
-        Dim data As IntPtr = Marshal.AllocCoTaskMem(fontBytes.Length)
-        Marshal.Copy(fontBytes, 0, data, fontBytes.Length)
-        customFont.AddMemoryFont(data, fontBytes.Length)
-        customFontData = data
+        customFontData = Marshal.AllocCoTaskMem(fontBytes.Length)
+        Marshal.Copy(fontBytes, 0, customFontData, fontBytes.Length)
+        customFont.AddMemoryFont(customFontData, fontBytes.Length)
         If customFont.Families.Length > 0 Then
             Dim fontName As String = customFont.Families(0).Name ' Change the index if necessary
             Console.WriteLine("Loaded Font Family: " & fontName)
-            Dim customFontInstance As New Font(customFont.Families(0), 12, FontStyle.Regular)
-            Return customFontInstance
+            Return New Font(customFont.Families(0), 12, FontStyle.Regular)
         Else
             Console.WriteLine("No font family was loaded.")
             Return Nothing

@@ -1,18 +1,17 @@
 Public Class updateInfo
-    Dim cnt As Integer = 0
+    Dim longitudAnterior As Integer = 0
     Dim leaving As Boolean = False
 
     Dim snow As snowGenerator
 
     Private Sub TextBox1_TextChanged(sender As Object, e As EventArgs) Handles TextBox1.TextChanged
-        ' cnt holds the previous text length, so a shorter text means a deletion and gets the
-        ' deselect sound.
-        If cnt > TextBox1.Text.Length Then
+        ' A text shorter than the previous one is a deletion and gets the deselect sound.
+        If longitudAnterior > TextBox1.Text.Length Then
             sfx.PlaySFX(My.Resources.btn_desel)
         Else
             sfx.PlaySFX(My.Resources.btn_sel)
         End If
-        cnt = TextBox1.Text.Length
+        longitudAnterior = TextBox1.Text.Length
 
         If TextBox1.Text = "GRACIAS DORVIDEX; POR LA COMPAÑÍA" Then
             My.Settings.firstSetup = False
