@@ -19,9 +19,9 @@ Module contentCheck
                 MainMenu.pc_minor_new = Convert.ToInt32(strComps(1))
                 MainMenu.pc_rev_new = Convert.ToInt32(strComps(2))
                 ' Comprobación de actualización Mayor o Menor disponible.
-                If Convert.ToInt32(strComps(0)) > MainMenu.pc_major Then
+                If MainMenu.pc_major_new > MainMenu.pc_major Then
                     Return 2 ' Actualización Mayor
-                ElseIf Convert.ToInt32(strComps(0)) = MainMenu.pc_major And (Convert.ToInt32(strComps(1)) > MainMenu.pc_minor Or (Convert.ToInt32(strComps(1)) = MainMenu.pc_minor And Convert.ToInt32(strComps(2)) > MainMenu.pc_rev)) Then
+                ElseIf MainMenu.pc_major_new = MainMenu.pc_major And (MainMenu.pc_minor_new > MainMenu.pc_minor Or (MainMenu.pc_minor_new = MainMenu.pc_minor And MainMenu.pc_rev_new > MainMenu.pc_rev)) Then
                     Return 1 ' Actualización Menor
                 End If
             Else
